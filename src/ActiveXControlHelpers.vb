@@ -3,16 +3,11 @@
 ''' </summary>
 Friend Module ActiveXControlHelpers
 
-    ''' <summary>
-    ''' Converts a colour to the OLE colour integer that COM clients exchange.
-    ''' </summary>
+    ' COM clients exchange colours as OLE colour integers.
     Function GetOleColorFromColor(ByVal value As Color) As Integer
         Return ColorTranslator.ToOle(value)
     End Function
 
-    ''' <summary>
-    ''' Converts an OLE colour integer from a COM client to a colour.
-    ''' </summary>
     Function GetColorFromOleColor(ByVal value As Integer) As Color
         Return ColorTranslator.FromOle(value)
     End Function
@@ -20,6 +15,7 @@ Friend Module ActiveXControlHelpers
     ''' <summary>
     ''' Tells the form that holds the control that the control has lost the focus, so that the form
     ''' no longer counts it as its active control and controls in other MDI windows can be activated.
+    ''' Mono leaves the active control as it is when it is set to Nothing.
     ''' </summary>
     Sub HandleFocus(ByVal target As Control)
         Dim parentForm As Form = target.FindForm()

@@ -1,45 +1,36 @@
 Namespace VerificaConcessionari
 
     ''' <summary>
-    ''' Client del web service SAV
+    ''' Client del web service SAV, all'indirizzo della chiave appSettings SavUrl del programma host
     ''' </summary>
-    ''' <remarks>Chiama il metodo remoto verificaConcessionari all'indirizzo letto dalla chiave
-    ''' appSettings SavUrl della configurazione del programma host.</remarks>
     <WebServiceBinding(Namespace:=verificaConcessionari.SavNamespace)> _
     Public Class verificaConcessionari
         Inherits SoapHttpClientProtocol
 
         Friend Const SavNamespace As String = "urn:sav"
 
+        ' Letto prima del costruttore della classe base: dopo, Mono non legge più gli appSettings di
+        ' un AppDomain secondario.
+        Private Shared ReadOnly strSavUrl As String = ConfigurationManager.AppSettings("SavUrl")
+
         Private strEsito As String
         Private strEsitoDescrizione As String
 
         Public Sub New()
-            Me.Url = ConfigurationManager.AppSettings("SavUrl")
+            ' Senza indirizzo la chiamata fallisce e restituisce 5.
+            If strSavUrl IsNot Nothing Then Me.Url = strSavUrl
         End Sub
 
-        ''' <summary>
-        ''' Nome Utente web service SAV
-        ''' </summary>
         Property NomeUtente() As String
 
-        ''' <summary>
-        ''' Password web service SAV
-        ''' </summary>
         Property [Password]() As String
 
-        ''' <summary>
-        ''' Esito dell'ultima verifica: OK = L’autorizzazione è concessa, KO = L’autorizzazione non è concessa
-        ''' </summary>
         ReadOnly Property Esito() As String
             Get
                 Return strEsito
             End Get
         End Property
 
-        ''' <summary>
-        ''' Testo cortesia dell'ultima verifica
-        ''' </summary>
         ReadOnly Property EsitoDescrizione() As String
             Get
                 Return strEsitoDescrizione
@@ -47,13 +38,10 @@ Namespace VerificaConcessionari
         End Property
 
         ''' <summary>
-        ''' Verifica concessionario
+        ''' Verifica concessionario, con la data nel formato gg/mm/aaaa
         ''' </summary>
-        ''' <param name="codiceFiscale">Codice Fiscale</param>
-        ''' <param name="data">Data nel formato gg/mm/aaaa</param>
-        ''' <returns>0 = OK; 1 = nome utente mancante, 2 = password mancante, 3 = codice fiscale
-        ''' mancante, 4 = data mancante o non valida, 5 = servizio non raggiungibile o risposta non
-        ''' valida; oltre il 5 il codice del servizio remoto.</returns>
+        ''' <returns>0 = OK; 1 = nome utente, 2 = password, 3 = codice fiscale mancante, 4 = data
+        ''' mancante o non valida, 5 = servizio non raggiungibile; oltre il 5 il codice del servizio.</returns>
         Function inviaVerificaConcessionario(ByVal codiceFiscale As String, ByVal data As String) As Integer
             Dim codice As Integer
             Dim dataVerifica As Date

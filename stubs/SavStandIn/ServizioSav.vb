@@ -12,9 +12,7 @@ Public Module ServizioSav
         Thread.Sleep(Timeout.Infinite)
     End Sub
 
-    ''' <summary>
-    ''' Apre l'ascolto sul prefisso dato e risponde alle richieste in un thread a parte.
-    ''' </summary>
+    ' Apre l'ascolto sul prefisso dato e risponde alle richieste in un thread a parte.
     Public Sub Avvia(ByVal prefisso As String)
         Dim ascoltatore As New HttpListener()
         ascoltatore.Prefixes.Add(prefisso)
@@ -36,14 +34,12 @@ Public Module ServizioSav
         Dim codice As Integer = Verifica(campo("nomeUtente"), campo("password"), campo("codiceFiscale"), campo("data"), descrizione)
 
         Dim risposta As XElement = _
-            <soap:Envelope xmlns:soap="http://schemas.xmlsoap.org/soap/envelope/">
-                <soap:Body>
-                    <verificaConcessionariResponse xmlns="urn:sav">
-                        <verificaConcessionariResult><%= codice %></verificaConcessionariResult>
-                        <descrizione><%= descrizione %></descrizione>
-                    </verificaConcessionariResponse>
-                </soap:Body>
-            </soap:Envelope>
+            <s:Envelope xmlns:s="http://schemas.xmlsoap.org/soap/envelope/"><s:Body>
+                <verificaConcessionariResponse xmlns="urn:sav">
+                    <verificaConcessionariResult><%= codice %></verificaConcessionariResult>
+                    <descrizione><%= descrizione %></descrizione>
+                </verificaConcessionariResponse>
+            </s:Body></s:Envelope>
 
         contesto.Response.ContentType = "text/xml; charset=utf-8"
         Using scrittore As New StreamWriter(contesto.Response.OutputStream)
@@ -51,11 +47,8 @@ Public Module ServizioSav
         End Using
     End Sub
 
-    ''' <summary>
-    ''' Verifica le credenziali e l'autorizzazione del concessionario alla data.
-    ''' </summary>
-    ''' <returns>0 = autorizzazione concessa, 10 = credenziali non valide, 11 = codice fiscale non
-    ''' di un concessionario, 12 = concessionario non autorizzato alla data</returns>
+    ' 0 = autorizzazione concessa, 10 = credenziali non valide, 11 = codice fiscale non di un
+    ' concessionario, 12 = concessionario non autorizzato alla data
     Private Function Verifica(ByVal nomeUtente As String, ByVal password As String, ByVal codiceFiscale As String, _
       ByVal data As String, ByRef descrizione As String) As Integer
         Dim record = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "concessionari.txt")) _
