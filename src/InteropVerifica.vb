@@ -1,4 +1,4 @@
-<Microsoft.VisualBasic.ComClass("120206df-d1aa-4041-994b-60d532f53ced", "30e22379-5da6-4af5-b039-ad0df5e5db10", "384b4377-f7b8-4238-9ca1-c0b659013f86")> _
+<Microsoft.VisualBasic.ComClass(InteropVerifica.ClassId, InteropVerifica.InterfaceId, InteropVerifica.EventsId)> _
 Partial Public Class InteropVerifica
 
 #Region "COM GUIDs"
@@ -6,10 +6,6 @@ Partial Public Class InteropVerifica
     ' and its COM interfaces. If you change them, existing 
     ' clients will no longer be able to access the class.
     Public Const ClassId As String = "120206df-d1aa-4041-994b-60d532f53ced"
-    ''' <summary>
-    ''' These three constants repeat the GUIDs in the ComClass attribute and must stay identical to
-    ''' them.
-    ''' </summary>
     Public Const InterfaceId As String = "30e22379-5da6-4af5-b039-ad0df5e5db10"
     Public Const EventsId As String = "384b4377-f7b8-4238-9ca1-c0b659013f86"
 #End Region
